@@ -996,7 +996,7 @@ Public Class CSequences
                         GeneticCode = GeneticCodes.STANDARD
                         Exit Do
                     Else
-                        If UCase(s).Contains("VERTEBRATE") And UCase(s).Contains("MITOCHONDRIAL") Then
+                        If UCase(s).Contains("VERTEBRATE") And Not UCase(s).Contains("INVERTEBRATE") And UCase(s).Contains("MITOCHONDRIAL") Then
                             GeneticCode = GeneticCodes.VERT_MITO
                             Exit Do
                         Else
