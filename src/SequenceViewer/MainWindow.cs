@@ -288,7 +288,7 @@ namespace SequenceViewer
 
 					int width = realEnd - realStart + 1;
 
-					int x = (f.Location.LocationStart < start) ? 0 : ((f.Location.LocationStart - start + 1) % NumberOfBasesPerLine - 1);
+					int x = (f.Location.LocationStart < start) ? 0 : ((f.Location.LocationStart - start) % NumberOfBasesPerLine);
 					int y = (f.Location.LocationStart < start) ? 0 : ((f.Location.LocationStart - start) / NumberOfBasesPerLine);
 
 					Rectangle rectangle;
