@@ -1,0 +1,48 @@
+''' <summary>V2: File > Open and the rules of CSequences.OpenSequenceFile.</summary>
+Public Class SequenceFileTests
+
+    <Fact>
+    Public Sub OpenFillsTheInputTab()
+        Using form = Opened(ThreeSequences)
+            Dim lines = Viewer.Lines(form, "rtbInput")
+            Assert.Contains("NSequences: 3", lines)
+            Assert.Contains("Human  " & vbTab & "ATGAGAATATGACCC", lines)
+            Assert.Contains("Gorilla" & vbTab & "ATG-GAATTTGACCG", lines)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelDropsTheLoadedFile()
+        Using form = Opened(ThreeSequences)
+            Click(form, "OpenToolStripMenuItem1", Pressed("Cancel"))
+            Dim messages = Click(form, "ShowAllBasePairsToolStripMenuItem")
+            Assert.Equal({"You need to open a sequence file first."}, messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReadsIdsBasesNotesAndLabels()
+        Dim sequences As New CSequences
+        Assert.True(sequences.OpenSequenceFile(SequenceFile(ThreeSequences)))
+        Assert.Equal({"Human", "Chimp", "Gorilla"}, sequences.SequenceIDs)
+        Assert.Equal(15, sequences.Nbp)
+        Assert.Equal("A"c, sequences.Sequences(0, 0))
+        Assert.Equal("-"c, sequences.Sequences(2, 3))
+        Assert.Equal("Three short sequences" & vbCrLf, sequences.Notes)
+        Assert.Equal({" ", " ", " ", "A", "T", "G", " "}, sequences.Label.Take(7))
+    End Sub
+
+    <Theory>
+    <InlineData("ACGT" & vbLf, "There does not seem to be any DNA sequences")>
+    <InlineData("#only" & vbLf, "There does not seem to be any data")>
+    <InlineData("#a" & vbLf & "ACNT" & vbLf & "#b" & vbLf & "ACGT" & vbLf, "There was a problem reading the first DNA sequence")>
+    <InlineData("#a" & vbLf & "ACGT" & vbLf & "#b" & vbLf & "AC.T" & vbLf, "There was a problem reading DNA sequence #2")>
+    <InlineData("#a" & vbLf & "ACGT" & vbLf & "#b" & vbLf & "ACG" & vbLf & "#c" & vbLf & "ACGT" & vbLf, "seems to have fewer base pairs")>
+    <InlineData("#a" & vbLf & "ACG" & vbLf & "#b" & vbLf & "ACGT" & vbLf, "seems to be longer")>
+    Public Sub RefusesAFileWithAMessage(text As String, message As String)
+        Dim opened As Boolean = True
+        Dim messages = Answering(Sub() opened = New CSequences().OpenSequenceFile(SequenceFile(text)))
+        Assert.False(opened)
+        Assert.Contains(message, messages.Single())
+    End Sub
+End Class
