@@ -28,7 +28,7 @@ Public Class DisplayTests
     Public Sub HiddenFirstSequenceMakesTheNextOneTheReference()
         Dim sequences As New CSequences
         sequences.OpenSequenceFile(SequenceFile(ThreeSequences))
-        Dim lines = sequences.SequencesToStringInterleaved(120, False, {False, True, True}).Replace(vbCr, "").Split(CChar(vbLf))
+        Dim lines = Viewer.Lines(sequences.SequencesToStringInterleaved(120, False, {False, True, True}))
         Assert.Contains("Chimp  " & vbTab & "ATGAGGATATGGCCC", lines)
         Assert.Contains("Gorilla" & vbTab & "...-.A..T..A..G", lines)
         Assert.DoesNotContain(lines, Function(line) line.StartsWith("Human"))

@@ -93,7 +93,11 @@ Friend Module Viewer
 
     ''' <summary>The box's text as lines.</summary>
     Public Function Lines(form As Form, name As String) As String()
-        Return Box(form, name).Text.Replace(vbCr, "").Split(CChar(vbLf))
+        Return Lines(Box(form, name).Text)
+    End Function
+
+    Public Function Lines(text As String) As String()
+        Return text.Replace(vbCr, "").Split(CChar(vbLf))
     End Function
 
     Private Function AllControls(parent As Control) As IEnumerable(Of Control)
