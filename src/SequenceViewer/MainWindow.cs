@@ -175,7 +175,9 @@ namespace SequenceViewer
 			if (openFileDialog.ShowDialog().Value)
 			{
 				string openFileName = openFileDialog.FileName;
-				this.LoadSequence(openFileName);
+				this.ShowWaitScreen();
+				this.Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, new LoadSequenceDelegate(this.LoadSequence), openFileName);
+				this.Dispatcher.BeginInvoke(System.Windows.Threading.DispatcherPriority.Background, new HideScreenDelegate(this.HideWaitScreen));
 
 				this.Viewer.Visibility = System.Windows.Visibility.Visible;
 				this.FeaturePanel.Visibility = System.Windows.Visibility.Visible;
@@ -206,7 +208,7 @@ namespace SequenceViewer
 						// A byte array is kept for indexed access by tile position.
 						this.SequenceData = seq.Select(b => b).ToArray();
 
-						this.totalPages = this.SequenceData.Length / this.pageSize + 1;
+						this.totalPages = (this.SequenceData.Length + this.pageSize - 1) / this.pageSize;
 						this.tbTotalPages.Text = this.totalPages.ToString();
 
 						this.currentPage = 1;
@@ -940,7 +942,7 @@ namespace SequenceViewer
 				this.txtPageSize.Text = newPageSize.ToString();
 				this.pageSize = newPageSize;
 
-				this.totalPages = this.SequenceData.Length / this.pageSize + 1;
+				this.totalPages = (this.SequenceData.Length + this.pageSize - 1) / this.pageSize;
 				this.tbTotalPages.Text = this.totalPages.ToString();
 				
 				this.currentPage = 1;
