@@ -71,6 +71,7 @@ Public Class CSequences
             boolIndel = False
 
             For jj = 0 To NTriplets - 1
+                boolIndel = False
                 n1 = Sequences(ii, jj * 3)
                 n2 = Sequences(ii, jj * 3 + 1)
                 n3 = Sequences(ii, jj * 3 + 2)
@@ -942,14 +943,14 @@ Public Class CSequences
 
         ' This first pass only checks that some line, after leading tabs and spaces, starts with
         ' "#".
-        Do
+        Do Until a.EndOfStream
             strLine = a.ReadLine()
             strLine = CStr(strLine.Trim(ControlChars.Tab, " "c))
             If Left(strLine, 1) = "#" Then
                 blnContainsSequences = True
                 Exit Do
             End If
-        Loop Until a.EndOfStream
+        Loop
 
         a.Close()
 
@@ -963,7 +964,7 @@ Public Class CSequences
         Try
             a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
             ' There is no end-of-file test here. The loop stops only at a line whose first
-            ' character is "#".
+            ' character, after leading tabs and spaces, is "#", as the first pass found one.
             Do
                 s = a.ReadLine()
                 If UCase(Left(s, 4)) = "NOTE" Then
@@ -972,7 +973,7 @@ Public Class CSequences
                     ss = ss.Trim(ControlChars.Tab, " "c)
                     Notes = Notes & ss & ControlChars.NewLine
                 End If
-                If Left(s, 1) = "#" Then Exit Do
+                If Left(s.TrimStart(ControlChars.Tab, " "c), 1) = "#" Then Exit Do
             Loop
             a.Close()
         Catch
@@ -1019,7 +1020,7 @@ Public Class CSequences
                     End If
                 End If
                 ' Reaching the first ID line without a match uses the standard code.
-                If Left(s, 1) = "#" Then
+                If Left(s.TrimStart(ControlChars.Tab, " "c), 1) = "#" Then
                     'just use standard
                     GeneticCode = GeneticCodes.STANDARD
                     Exit Do
@@ -1067,6 +1068,7 @@ Public Class CSequences
 
 
         Catch
+            a.Close()
             MessageBox.Show(
                 "There was some difficulty counting the number of sequences in the file. Each sequence ID should be preceded with a # symbol.",
                 "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1130,10 +1132,12 @@ Public Class CSequences
 
                             ' Any other character, such as "N" or ".", rejects the whole file.
                             MessageBox.Show("There was a problem reading the first DNA sequence." & ControlChars.NewLine & ControlChars.NewLine & "An  unexpected character was found: '" & Chr(c) & "'" & ControlChars.NewLine & ControlChars.NewLine & ControlChars.NewLine & "The file can not be opened until this problem is fixed.", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            a.Close()
                             Return False
                         End If
                     Catch
                         MessageBox.Show("The was a problem reading the first sequence: '" & SequenceIDs(nseqReading - 1) & "'" & "", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        a.Close()
                         Return False
                     End Try
                 End If
@@ -1213,6 +1217,7 @@ continueNextC:
                                 "All sequences must have the same number of base pairs." & ControlChars.NewLine & ControlChars.NewLine &
                                 "The file can not be opened until this is fixed.",
                                 "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            a.Close()
                             Return False
                         Else
                             If c = 9 Then GoTo continueNextC2
@@ -1221,6 +1226,7 @@ continueNextC:
                             If c = 32 Then GoTo continueNextC2
 
                             MessageBox.Show("There was a problem reading DNA sequence #" & nseqReading & ", '" & SequenceIDs(nseqReading - 1) & "'." & ControlChars.NewLine & ControlChars.NewLine & "An  unexpected character was found: '" & Chr(c) & "'" & ControlChars.NewLine & ControlChars.NewLine & ControlChars.NewLine & "The file can not be opened until this problem is fixed.", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            a.Close()
                             Return False
                         End If
                     Catch
@@ -1234,9 +1240,11 @@ continueNextC:
                                 ControlChars.NewLine & ControlChars.NewLine & "The file can not be opened until this problem is fixed.",
                                 "Sequence Viewer for Students",
                                 MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            a.Close()
                             Return False
                         Else
                             MessageBox.Show("The was a problem reading the sequence: '" & SequenceIDs(nseqReading - 1) & "'" & "", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            a.Close()
                             Return False
                         End If
                     End Try
@@ -1244,7 +1252,9 @@ continueNextC:
 
             End If
 continueNextC2:
-        Loop Until a.Peek() = -1
+            ' A last sequence that ends short without a line break goes round once more, to the
+            ' length check above.
+        Loop Until a.Peek() = -1 AndAlso i >= Nbp
         a.Close()
 
         Try
@@ -1283,7 +1293,7 @@ continueNextC2:
                     Next
                 End If
                 ' Only lines before the first ID line are searched for labels.
-                If Left(strLine, 1) = "#" Then Exit Do
+                If Left(strLine.TrimStart(ControlChars.Tab, " "c), 1) = "#" Then Exit Do
             Loop
             a.Close()
         Catch

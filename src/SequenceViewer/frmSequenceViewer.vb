@@ -96,6 +96,7 @@ Public Class frmSequenceViewer
         Next i
 
         'Show DNA sequences
+        blnDNA = True
         rtbInput.Text = mSequences.SequencesToStringInterleaved(NbpSegment, ShowAllBasePairs, DisplaySequence)
 
         'Show Input Page

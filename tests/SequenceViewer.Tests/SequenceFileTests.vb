@@ -32,6 +32,18 @@ Public Class SequenceFileTests
         Assert.Equal({" ", " ", " ", "A", "T", "G", " "}, sequences.Label.Take(7))
     End Sub
 
+    ' The ID lines start with a space and a tab; the text after them is read as usual.
+    <Fact>
+    Public Sub ReadsIdLinesThatStartWithBlanks()
+        Dim sequences As New CSequences
+        Dim file = SequenceFile("NOTE indented" & vbLf & "GENETIC_CODE NONE" & vbLf & " #a" & vbLf & "ACGT" & vbLf & vbTab & "#b" & vbLf & "ACGA" & vbLf)
+        Dim opening = Task.Run(Function() sequences.OpenSequenceFile(file))
+        Assert.True(opening.Wait(10000) AndAlso opening.Result)
+        Assert.Equal({"a", "b"}, sequences.SequenceIDs)
+        Assert.Equal("indented" & vbCrLf, sequences.Notes)
+        Assert.Equal(CSequences.GeneticCodes.NONE, sequences.GeneticCode)
+    End Sub
+
     <Theory>
     <InlineData("ACGT" & vbLf, "There does not seem to be any DNA sequences")>
     <InlineData("#only" & vbLf, "There does not seem to be any data")>

@@ -22,12 +22,13 @@ Public Class TranslationTests
         Assert.Equal(expected, AminoAcids(sequences, 0))
     End Sub
 
+    ' Only the codon that mixes a gap with bases is marked, not the codons after it.
     <Fact>
     Public Sub MarksGapCodons()
         Dim sequences As New CSequences
-        sequences.OpenSequenceFile(SequenceFile("#a" & vbLf & "---ATG" & vbLf & "#b" & vbLf & "ATGA-G" & vbLf))
-        Assert.Equal("---Met", AminoAcids(sequences, 0))
-        Assert.Equal("Met***", AminoAcids(sequences, 1))
+        sequences.OpenSequenceFile(SequenceFile("#a" & vbLf & "---ATGATG" & vbLf & "#b" & vbLf & "ATGA-GATG" & vbLf))
+        Assert.Equal("---MetMet", AminoAcids(sequences, 0))
+        Assert.Equal("Met***Met", AminoAcids(sequences, 1))
     End Sub
 
     <Theory>
@@ -36,6 +37,16 @@ Public Class TranslationTests
     Public Sub RefusesToTranslate(text As String, message As String)
         Using form = Opened(text)
             Assert.Equal({message}, Click(form, "ShowAminoAcidSequenceToolStripMenuItem"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAFileShowsItsDnaAgain()
+        Using form = Opened(ThreeSequences)
+            Click(form, "ShowAminoAcidSequenceToolStripMenuItem")
+            Click(form, "OpenToolStripMenuItem1", Typed(SequenceFile("#a" & vbLf & "ATGA" & vbLf)))
+            Click(form, "ChangeSegmentLengthToolStripMenuItem", Typed("60"))
+            Assert.Contains("a" & vbTab & "ATGA", Viewer.Lines(form, "rtbInput"))
         End Using
     End Sub
 
