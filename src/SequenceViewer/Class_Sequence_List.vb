@@ -53,27 +53,29 @@ Class Class_Sequence_List
 
         Dim tmpSequence As Class_Sequence()
         Dim tmpString As String
+        Dim tmpRest As String
 
-        For currentListIndex = 0 To currentSequencesList.Count - 1
-            tmpSequence = CType(currentSequencesList(currentListIndex), Class_Sequence())
+        For i = 0 To currentSequencesList.Count - 1
+            tmpSequence = CType(currentSequencesList(i), Class_Sequence())
 
             ' Titles are read by the same index as the sequences, so currentTitleList must line up
             ' with currentSequencesList.
-            tmpString = ">" & CType(currentTitleList(currentListIndex), String) & vbCrLf
+            tmpString = ">" & CType(currentTitleList(i), String) & vbCrLf
 
             For j = 0 To tmpSequence.Length - 1
 
                 ' Lines wrap at 60 characters, so a 150-base sequence is written as lines of 60,
-                ' 60 and 30. Each Sequence field is emptied as it is written, so the objects hold
-                ' no sequence after saving.
-                Do While tmpSequence(j).Sequence.Length > 0
+                ' 60 and 30. A copy of each Sequence field is emptied as it is written, so the
+                ' objects keep their sequences.
+                tmpRest = tmpSequence(j).Sequence
+                Do While tmpRest.Length > 0
 
-                    If tmpSequence(j).Sequence.Length > 60 Then
-                        tmpString = tmpString & tmpSequence(j).Sequence.Substring(0, 60) & vbCrLf
-                        tmpSequence(j).Sequence = tmpSequence(j).Sequence.Substring(60)
+                    If tmpRest.Length > 60 Then
+                        tmpString = tmpString & tmpRest.Substring(0, 60) & vbCrLf
+                        tmpRest = tmpRest.Substring(60)
                     Else
-                        tmpString = tmpString & tmpSequence(j).Sequence & vbCrLf
-                        tmpSequence(j).Sequence = ""
+                        tmpString = tmpString & tmpRest & vbCrLf
+                        tmpRest = ""
                     End If
 
                 Loop
@@ -82,7 +84,7 @@ Class Class_Sequence_List
 
             Files_WriteToFile(strWriteToPath, tmpString)
 
-        Next currentListIndex
+        Next i
 
     End Sub
 
@@ -97,15 +99,15 @@ Class Class_Sequence_List
         ' Lets pending window messages be handled before the parse starts.
         System.Windows.Forms.Application.DoEvents()
 
-        NewLine = vbCrLf
+        NewLine = "LINEFEED"
 
+        ' The loop below reads the first line too.
         NewString = FileText
-        Strings_GetNextString(NewString, FileText, NewLine)
 
         ReDim Preserve Me.AllLists(Me.AllLists.Length)
         ListNumber = Me.AllLists.Length - 1
 
-        ReDim Me.AllLists(ListNumber)
+        ReDim Preserve Me.AllLists(ListNumber)
         Me.AllLists(ListNumber) = New ArrayList
 
         Me.currentTitleList = New ArrayList
@@ -130,7 +132,7 @@ Class Class_Sequence_List
                 ReDim Preserve Me.AllLists(Me.AllLists.Length)
                 ListNumber = Me.AllLists.Length - 1
 
-                ReDim Me.AllLists(ListNumber)
+                ReDim Preserve Me.AllLists(ListNumber)
                 Me.AllLists(ListNumber) = New ArrayList
 
 
@@ -146,7 +148,8 @@ Class Class_Sequence_List
         Loop
 
         Me.currentListIndex = 0
-        Me.currentList = CType(Me.AllLists(0), ArrayList)
+        ' The first record of this text, or its empty list of lines before any header.
+        Me.currentList = CType(Me.AllLists(Me.AllLists.Length - Math.Max(Me.currentTitleList.Count, 1)), ArrayList)
 
     End Sub
 
