@@ -59,7 +59,8 @@ namespace SequenceViewer
                 txtStart.IsEnabled = false;
                 txtEnd.IsEnabled = false;
 
-                //Set feature Key
+                // Set feature Key. A key that is not in the list selects nothing, so Qualifiers
+                // stays null and no qualifier row is shown.
                 cbKey.SelectedItem = fi.Key;
                 cbKey.IsEnabled = false;
 
@@ -71,7 +72,7 @@ namespace SequenceViewer
                 {
                     // If it a standard qualifier or should be dispayed
                     // Display it in the UI
-                    if (Qualifiers.Contains(item.Key.Replace("\"", "")))
+                    if (Qualifiers != null && Qualifiers.Contains(item.Key.Replace("\"", "")))
                     {
                         AddQualifierRow(item.Key.Replace("\"",""), item.Value);
                     }
@@ -243,9 +244,9 @@ namespace SequenceViewer
                 else // Only one value exists
                 {
                     // A value that parses as a boolean (for example "True") is written to a
-                    // CheckBox, which exists only if c_SelectionChanged built one when
-                    // cb.SelectedItem was set above.
-                    if (Boolean.TryParse(qualifierValue[0], out ret))
+                    // CheckBox where c_SelectionChanged built one when cb.SelectedItem was set
+                    // above; a string qualifier keeps its TextBox.
+                    if (Boolean.TryParse(qualifierValue[0], out ret) && input.Children[0] is CheckBox)
                     {
                         ((CheckBox)input.Children[0]).IsChecked = ret;
                     }
@@ -394,8 +395,10 @@ namespace SequenceViewer
             {
                 featureItem = _selectedFeatureItem;
 
-                //Clear the qualifiers - Really important!
-                featureItem.Qualifiers.Clear();
+                // Clear the qualifiers that the editor shows - Really important! The rows below
+                // add them back; the others are kept.
+                foreach (string shown in featureItem.Qualifiers.Keys.Where(k => Qualifiers.Contains(k.Replace("\"", ""))).ToList())
+                    featureItem.Qualifiers.Remove(shown);
             }
 
             // Always enclose label in double quotes (just as bioedit does)
@@ -411,6 +414,10 @@ namespace SequenceViewer
             {
                 //Get the qualifier and value
                 string qualifier = (child.Children[0] as ComboBox).SelectedItem as string;
+
+                // A row whose qualifier was never chosen adds nothing.
+                if (qualifier == null)
+                    continue;
 
                 PropertyInfo propertyInfo = standardFeatureType.GetProperty(typeof(StandardQualifierNames).GetFields(
                 BindingFlags.Static | BindingFlags.Public)
