@@ -83,8 +83,8 @@ namespace SequenceViewer
 		Line SelectionEndMark;
 
 		/// <summary>
-		/// Only A, C, G and T in either case have a colour, so any other byte makes the dictionary
-		/// lookup throw KeyNotFoundException.
+		/// Only A, C, G and T in either case have a colour of their own; any other byte, such as U
+		/// or N, is drawn light grey.
 		/// </summary>
 		private void DrawNucleotide(int row, int col, int width, int height, byte nucleotide)
 		{
@@ -94,7 +94,7 @@ namespace SequenceViewer
 			Canvas.SetLeft(rectangle, col);
 			rectangle.Width = width;
 			rectangle.Height = height;
-			rectangle.Fill = new SolidColorBrush(NucleotideColorScheme[nucleotide]);
+			rectangle.Fill = new SolidColorBrush(NucleotideColorScheme.ContainsKey(nucleotide) ? NucleotideColorScheme[nucleotide] : Colors.LightGray);
 			rectangle.Stroke = new SolidColorBrush(Colors.Black);
 			rectangle.StrokeThickness = .25;
 
@@ -132,9 +132,9 @@ namespace SequenceViewer
 				
 				posY++;
 
-				// The label interval is 1000 / zoom percent. At 100 % the label falls on bases 1,
-				// 11, 21 of the page; at 200 % on every 5th base.
-				if (numOrigX % (1000 / Convert.ToInt32(textBox1.Text)) == 1)
+				// The label interval is ten tiles at 100 %, scaled by the tile size in use. At 100 %
+				// (16) the label falls on bases 1, 11, 21 of the page; at 200 % (32) on every 5th base.
+				if (numOrigX % (10 * RECT_DIMM / this.RectangleDimension) == 1)
 				{
 					TextBlock origXtb = new TextBlock();
 					origXtb.Height = this.RectangleDimension;
@@ -229,8 +229,8 @@ namespace SequenceViewer
 				MessageBox.Show(ex.Message, Properties.Resources.ApplicationName);
 			}
 
-			this.btnSaveSequence.IsEnabled = true;
-			this.btnAddAnnotation.IsEnabled = true;
+			this.btnSaveSequence.IsEnabled = this.CurrentSequence != null;
+			this.btnAddAnnotation.IsEnabled = this.CurrentSequence != null;
 		}
 
 		/// <summary>
@@ -278,6 +278,8 @@ namespace SequenceViewer
 		private void DrawSequenceFeatures(int start, int end)
 		{
 			this.AnnotationRectanglesMap.Clear();
+			this.RectangleAnnotationMap.Clear();
+			this.RectangleTextBlockMap.Clear();
 
 			for (int i = 0; i < AnnotationLines.Length; i++)
 			{
@@ -471,7 +473,7 @@ namespace SequenceViewer
 		{
 			IEnumerable<Bio.IO.GenBank.FeatureItem> allFeatures = ((Bio.IO.GenBank.GenBankMetadata)CurrentSequence.Metadata["GenBank"]).Features.All;
 
-			IEnumerable<Bio.IO.GenBank.FeatureItem> list = allFeatures.Where(f => f.Location.LocationStart <= end && f.Location.LocationEnd >= start && f.Key != "source");
+			IEnumerable<Bio.IO.GenBank.FeatureItem> list = allFeatures.Where(f => f.Location.LocationStart <= end && f.Location.LocationEnd >= start && f.Key != "source").OrderBy(f => f.Location.LocationStart);
 
 			this.MaxFeaturesDepth = this.GetMaxFeaturesDepth(this.CurrentSequence, start, end);
 
@@ -483,9 +485,9 @@ namespace SequenceViewer
 			// per line.
 			NumberOfBasesPerLine = Convert.ToInt32(Math.Ceiling(this.mainCanvas.Width / this.RectangleDimension)) - 1;
 			this.AnnotationLines = new List<Bio.IO.GenBank.FeatureItem>[MaxFeaturesDepth];
-			// Gives each feature the first lane whose features it does not overlap. "intersects"
-			// stays true while lane i is free. A null lane is empty, so it accepts the feature at
-			// once.
+			// Gives each feature, in order of start, the first lane whose features it does not
+			// overlap, so MaxFeaturesDepth lanes hold them all. "intersects" stays true while lane i
+			// is free. A null lane is empty, so it accepts the feature at once.
 			foreach (Bio.IO.GenBank.FeatureItem f in list)
 			{
 				for (int i = 0; i < MaxFeaturesDepth; i++)
@@ -747,12 +749,13 @@ namespace SequenceViewer
 
 			if (this.mainCanvas.Children.Contains(SelectionStartMark))
 			{
-				// Converts the marks to base numbers: row * bases per line + column. The start
-				// adds 1 to be 1-based. The end mark sits at the left edge of the tile after the
-				// last selected base, so it needs no +1. Example: 56 per line, tile 16, row band
-				// 48: a mark at (32, 48) is row 1, column 2, giving 1 * 56 + 2 + 1 = 59.
-				int startValue = Convert.ToInt32(this.SelectionStartMark.Y1) / (RectangleDimension + RowGapHeight) * NumberOfBasesPerLine + Convert.ToInt32(this.SelectionStartMark.X1) / RectangleDimension + 1;
-				int endValue = Convert.ToInt32(this.SelectionEndMark.Y1) / (RectangleDimension + RowGapHeight) * NumberOfBasesPerLine + Convert.ToInt32(this.SelectionEndMark.X1) / RectangleDimension;
+				// Converts the marks to base numbers: the bases of the pages before this one, then
+				// row * bases per line + column. The start adds 1 to be 1-based. The end mark sits
+				// at the left edge of the tile after the last selected base, so it needs no +1.
+				// Example on page 1: 56 per line, tile 16, row band 48: a mark at (32, 48) is row 1,
+				// column 2, giving 1 * 56 + 2 + 1 = 59; on page 2 of 1000 bases, 1059.
+				int startValue = (this.currentPage - 1) * this.pageSize + Convert.ToInt32(this.SelectionStartMark.Y1) / (RectangleDimension + RowGapHeight) * NumberOfBasesPerLine + Convert.ToInt32(this.SelectionStartMark.X1) / RectangleDimension + 1;
+				int endValue = (this.currentPage - 1) * this.pageSize + Convert.ToInt32(this.SelectionEndMark.Y1) / (RectangleDimension + RowGapHeight) * NumberOfBasesPerLine + Convert.ToInt32(this.SelectionEndMark.X1) / RectangleDimension;
 
 				this.AnnotationMasterControl.Initialize(this.addMode, this, startValue, endValue, this.CurrentSequence.Count, null);
 			}
@@ -830,6 +833,9 @@ namespace SequenceViewer
 		private void btnDeleteAnnotation_Click(object sender, RoutedEventArgs e)
 		{
 			((Bio.IO.GenBank.GenBankMetadata)this.CurrentSequence.Metadata["GenBank"]).Features.All.Remove(this.SelectedAnnotation);
+			this.SelectedAnnotation = null;
+			this.btnEditAnnotation.IsEnabled = false;
+			this.btnDeleteAnnotation.IsEnabled = false;
 
 			this.Cursor = Cursors.Wait;
 			this.RepaintCanvas(true, (this.currentPage - 1) * this.pageSize + 1, this.currentPage * this.pageSize);
