@@ -68,7 +68,6 @@ Public Class CSequences
         ReDim AASequences(NSequences - 1, Nbp - 1)
 
         For ii = 0 To NSequences - 1
-            boolIndel = False
 
             For jj = 0 To NTriplets - 1
                 boolIndel = False
