@@ -523,13 +523,13 @@ namespace SequenceViewer
 			this.lstSeqFeatures.ItemsSource = list;
 		}
 
-		private void textBox1_KeyUp(object sender, KeyEventArgs e)
+		private void txtZoom_KeyUp(object sender, KeyEventArgs e)
 		{
 			if (e.Key == Key.Return)
 			{
 				int percent;
 				// Non-numeric input resets zoom to 100 %. The value is kept in 20..200.
-				if (!int.TryParse(this.textBox1.Text, out percent))
+				if (!int.TryParse(this.txtZoom.Text, out percent))
 					percent = 100;
 				
 				if (percent > 200)
@@ -538,7 +538,7 @@ namespace SequenceViewer
 				if (percent < 20)
 					percent = 20;
 				
-				this.textBox1.Text = percent.ToString();
+				this.txtZoom.Text = percent.ToString();
 				
 
 				if (this.SequenceData != null)
