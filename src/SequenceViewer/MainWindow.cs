@@ -86,12 +86,12 @@ namespace SequenceViewer
 		/// Only A, C, G and T in either case have a colour of their own; any other byte, such as U
 		/// or N, is drawn light grey.
 		/// </summary>
-		private void DrawNucleotide(int row, int col, int width, int height, byte nucleotide)
+		private void DrawNucleotide(int top, int left, int width, int height, byte nucleotide)
 		{
 			Rectangle rectangle = new Rectangle();
 			this.mainCanvas.Children.Add(rectangle);
-			Canvas.SetTop(rectangle, row);
-			Canvas.SetLeft(rectangle, col);
+			Canvas.SetTop(rectangle, top);
+			Canvas.SetLeft(rectangle, left);
 			rectangle.Width = width;
 			rectangle.Height = height;
 			rectangle.Fill = new SolidColorBrush(NucleotideColorScheme.ContainsKey(nucleotide) ? NucleotideColorScheme[nucleotide] : Colors.LightGray);
@@ -100,8 +100,8 @@ namespace SequenceViewer
 
 			TextBlock textBlock = new TextBlock();
             this.mainCanvas.Children.Add(textBlock);
-            Canvas.SetTop(textBlock, row);
-			Canvas.SetLeft(textBlock, col);
+            Canvas.SetTop(textBlock, top);
+			Canvas.SetLeft(textBlock, left);
 			textBlock.Width = width;
 			textBlock.Height = height;
 			textBlock.TextAlignment = TextAlignment.Center;
@@ -114,57 +114,57 @@ namespace SequenceViewer
 		/// </summary>
 		private void DrawSequence(int start, int end)
 		{
-			int posX = 0;
-			int posY = 0;
-			int posRow = 0;
-			int posAfterOrigX=0;
+			int row = 0;
+			int column = 0;
+			int top = 0;
+			int left=0;
 
-			int numOrigX = 0;
+			int basesDrawn = 0;
 			for (int i = start - 1; i < end; i++)
 			{
-				numOrigX++;
-				// posX counts rows and posY counts columns. Each row is one tile plus RowGapHeight
-				// tall, and the first RectangleDimension is left free for position labels.
+				basesDrawn++;
+				// Each row is one tile plus RowGapHeight tall, and the first RectangleDimension is
+				// left free for position labels.
 				// Example: 16 and 32 put rows at 16, 64, 112.
-				posRow = posX * (this.RectangleDimension + this.RowGapHeight) + this.RectangleDimension;
-				posAfterOrigX = posY * this.RectangleDimension;
-				this.DrawNucleotide(posRow, posAfterOrigX, this.RectangleDimension, this.RectangleDimension, this.SequenceData[i]);
+				top = row * (this.RectangleDimension + this.RowGapHeight) + this.RectangleDimension;
+				left = column * this.RectangleDimension;
+				this.DrawNucleotide(top, left, this.RectangleDimension, this.RectangleDimension, this.SequenceData[i]);
 				
-				posY++;
+				column++;
 
 				// The label interval is ten tiles at 100 %, scaled by the tile size in use. At 100 %
 				// (16) the label falls on bases 1, 11, 21 of the page; at 200 % (32) on every 5th base.
-				if (numOrigX % (10 * RECT_DIMM / this.RectangleDimension) == 1)
+				if (basesDrawn % (10 * RECT_DIMM / this.RectangleDimension) == 1)
 				{
-					TextBlock origXtb = new TextBlock();
-					origXtb.Height = this.RectangleDimension;
+					TextBlock positionLabel = new TextBlock();
+					positionLabel.Height = this.RectangleDimension;
 					
-					origXtb.Text = (start + numOrigX - 1).ToString();
-					origXtb.FontSize = .6 * this.RectangleDimension;
+					positionLabel.Text = (start + basesDrawn - 1).ToString();
+					positionLabel.FontSize = .6 * this.RectangleDimension;
 
-					this.mainCanvas.Children.Add(origXtb);
+					this.mainCanvas.Children.Add(positionLabel);
 
-					System.Windows.Controls.Canvas.SetTop(origXtb, posRow - this.RectangleDimension);
-					System.Windows.Controls.Canvas.SetLeft(origXtb, posAfterOrigX);
+					System.Windows.Controls.Canvas.SetTop(positionLabel, top - this.RectangleDimension);
+					System.Windows.Controls.Canvas.SetLeft(positionLabel, left);
 
 					Line tickLine = new Line() { Stroke = new SolidColorBrush(Colors.Black), StrokeThickness = 1 };
 
 					this.mainCanvas.Children.Add(tickLine);
-					System.Windows.Controls.Canvas.SetTop(tickLine, posRow);
-					System.Windows.Controls.Canvas.SetLeft(tickLine, posAfterOrigX + this.RectangleDimension / 2);
+					System.Windows.Controls.Canvas.SetTop(tickLine, top);
+					System.Windows.Controls.Canvas.SetLeft(tickLine, left + this.RectangleDimension / 2);
 					tickLine.X2 = tickLine.X1;
 					tickLine.Y2 = tickLine.Y1 - 0.2 * this.RectangleDimension;
 				}
 
-				if (posY >= this.NumberOfBasesPerLine)
+				if (column >= this.NumberOfBasesPerLine)
 				{
-					posY = 0;
-					posX++;
+					column = 0;
+					row++;
 				}
 			}
 
 			// Sized from the last row drawn, leaving room for its feature lanes.
-			this.mainCanvas.Height = posRow + this.RectangleDimension + this.RowGapHeight;
+			this.mainCanvas.Height = top + this.RectangleDimension + this.RowGapHeight;
 		}
 
 		private void btnLoadSequence_Click(object sender, RoutedEventArgs e)
