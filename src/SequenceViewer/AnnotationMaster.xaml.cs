@@ -66,7 +66,7 @@ namespace SequenceViewer
 
                 // The stored label carries surrounding double quotes (btnOK_Click adds them), so
                 // they are stripped before showing it for editing.
-                txtLabel.Text = fi.Label.Replace("\"", ""); ;
+                txtLabel.Text = fi.Label.Replace("\"", "");
 
                 foreach (var item in fi.Qualifiers)
                 {
@@ -289,9 +289,7 @@ namespace SequenceViewer
             string selectedFeature = cbKey.SelectedItem as string;
 
             //Dummy location
-            Location dummySL = new Location();
-
-            FeatureItem temp = new FeatureItem(selectedFeature, dummySL);
+            FeatureItem temp = new FeatureItem(selectedFeature, new Location());
             FeatureItem standardFeature = StandardFeatureMap.GetStandardFeatureItem(temp);
 
             Type standardFeatureType = standardFeature.GetType();

@@ -23,7 +23,7 @@ namespace SequenceViewer
 	public partial class MainWindow : Window
 	{
 		Dictionary<byte, Color> NucleotideColorScheme = new Dictionary<byte, Color>();
-		int RectangleDimension = 16;
+		int RectangleDimension = RECT_DIMM;
 		int RowGapHeight = 32;
 		int AnnotationHeight = 16;
 		int AnnotationGapHeight = 1;
@@ -206,7 +206,7 @@ namespace SequenceViewer
 
 						this.CurrentSequence = seq;
 						// A byte array is kept for indexed access by tile position.
-						this.SequenceData = seq.Select(b => b).ToArray();
+						this.SequenceData = seq.ToArray();
 
 						this.totalPages = (this.SequenceData.Length + this.pageSize - 1) / this.pageSize;
 						this.tbTotalPages.Text = this.totalPages.ToString();
@@ -466,7 +466,7 @@ namespace SequenceViewer
 				}
 			}
 
-			return sortedBasesList.Values.Select(r => r).Max();
+			return sortedBasesList.Values.Max();
 		}
 
 		private void GetSequenceFeatures(int start, int end)
@@ -544,7 +544,7 @@ namespace SequenceViewer
 				if (this.SequenceData != null)
 				{
 					// Integer arithmetic: 16 * 150 / 100 = 24, and 16 * 20 / 100 = 3.
-					this.RectangleDimension = Convert.ToInt32(RECT_DIMM * percent / 100);
+					this.RectangleDimension = RECT_DIMM * percent / 100;
 					// The repaint below passes false, so GetSequenceFeatures does not run and
 					// these layout values must be recomputed here.
 					this.RowGapHeight = this.MaxFeaturesDepth * (this.AnnotationHeight + this.AnnotationGapHeight) + this.RectangleDimension;
