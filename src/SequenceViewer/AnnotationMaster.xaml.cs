@@ -146,7 +146,7 @@ namespace SequenceViewer
             ComboBox cb = new ComboBox();
             // Rows share the Qualifiers list of the feature key selected when they were created.
             cb.ItemsSource = Qualifiers;
-            cb.SelectionChanged += new SelectionChangedEventHandler(c_SelectionChanged);
+            cb.SelectionChanged += new SelectionChangedEventHandler(cb_SelectionChanged);
             inputGrid.Children.Add(cb);
             Grid.SetColumn(cb, 0);
             cb.VerticalAlignment = System.Windows.VerticalAlignment.Center;
@@ -199,7 +199,7 @@ namespace SequenceViewer
             inputGrid.Children.Add(rb);
             Grid.SetColumn(rb, 2);
             rb.VerticalAlignment = System.Windows.VerticalAlignment.Center;
-            rb.Click += new RoutedEventHandler(b_Click);
+            rb.Click += new RoutedEventHandler(rb_Click);
 
 
             //Define the widths
@@ -244,7 +244,7 @@ namespace SequenceViewer
                 else // Only one value exists
                 {
                     // A value that parses as a boolean (for example "True") is written to a
-                    // CheckBox where c_SelectionChanged built one when cb.SelectedItem was set
+                    // CheckBox where cb_SelectionChanged built one when cb.SelectedItem was set
                     // above; a string qualifier keeps its TextBox.
                     if (Boolean.TryParse(qualifierValue[0], out ret) && input.Children[0] is CheckBox)
                     {
@@ -258,7 +258,7 @@ namespace SequenceViewer
             }
         }
 
-        void b_Click(object sender, RoutedEventArgs e)
+        void rb_Click(object sender, RoutedEventArgs e)
         {
             //The Remove button. Grid is sender.Parent
             //Remove the qualifier controls
@@ -272,7 +272,7 @@ namespace SequenceViewer
             ((StackPanel)((Grid)((TextBlock)((Hyperlink)sender).Parent).Parent).Children[0]).Children.Add(new TextBox());
         }
 
-        void c_SelectionChanged(object sender, SelectionChangedEventArgs e)
+        void cb_SelectionChanged(object sender, SelectionChangedEventArgs e)
         {
             Grid selectContainer = (sender as ComboBox).Parent as Grid;
 
