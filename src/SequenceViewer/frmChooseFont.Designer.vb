@@ -23,23 +23,23 @@ Partial Class frmChooseFont
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.RadioButton1 = New System.Windows.Forms.RadioButton()
+        Me.radSmall = New System.Windows.Forms.RadioButton()
         Me.radMedium = New System.Windows.Forms.RadioButton()
         Me.radLarge = New System.Windows.Forms.RadioButton()
-        Me.RadioButton2 = New System.Windows.Forms.RadioButton()
+        Me.radExtraLarge = New System.Windows.Forms.RadioButton()
         Me.cmdOK = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
-        'RadioButton1
+        'radSmall
         '
-        Me.RadioButton1.AutoSize = True
-        Me.RadioButton1.Location = New System.Drawing.Point(35, 41)
-        Me.RadioButton1.Name = "RadioButton1"
-        Me.RadioButton1.Size = New System.Drawing.Size(82, 17)
-        Me.RadioButton1.TabIndex = 0
-        Me.RadioButton1.TabStop = True
-        Me.RadioButton1.Text = "Small (8 pts)"
-        Me.RadioButton1.UseVisualStyleBackColor = True
+        Me.radSmall.AutoSize = True
+        Me.radSmall.Location = New System.Drawing.Point(35, 41)
+        Me.radSmall.Name = "radSmall"
+        Me.radSmall.Size = New System.Drawing.Size(82, 17)
+        Me.radSmall.TabIndex = 0
+        Me.radSmall.TabStop = True
+        Me.radSmall.Text = "Small (8 pts)"
+        Me.radSmall.UseVisualStyleBackColor = True
         '
         'radMedium
         '
@@ -63,16 +63,16 @@ Partial Class frmChooseFont
         Me.radLarge.Text = "Large (24 pt)"
         Me.radLarge.UseVisualStyleBackColor = True
         '
-        'RadioButton2
+        'radExtraLarge
         '
-        Me.RadioButton2.AutoSize = True
-        Me.RadioButton2.Location = New System.Drawing.Point(33, 142)
-        Me.RadioButton2.Name = "RadioButton2"
-        Me.RadioButton2.Size = New System.Drawing.Size(112, 17)
-        Me.RadioButton2.TabIndex = 3
-        Me.RadioButton2.TabStop = True
-        Me.RadioButton2.Text = "Extra Large (32 pt)"
-        Me.RadioButton2.UseVisualStyleBackColor = True
+        Me.radExtraLarge.AutoSize = True
+        Me.radExtraLarge.Location = New System.Drawing.Point(33, 142)
+        Me.radExtraLarge.Name = "radExtraLarge"
+        Me.radExtraLarge.Size = New System.Drawing.Size(112, 17)
+        Me.radExtraLarge.TabIndex = 3
+        Me.radExtraLarge.TabStop = True
+        Me.radExtraLarge.Text = "Extra Large (32 pt)"
+        Me.radExtraLarge.UseVisualStyleBackColor = True
         '
         'cmdOK
         '
@@ -89,10 +89,10 @@ Partial Class frmChooseFont
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(227, 273)
         Me.Controls.Add(Me.cmdOK)
-        Me.Controls.Add(Me.RadioButton2)
+        Me.Controls.Add(Me.radExtraLarge)
         Me.Controls.Add(Me.radLarge)
         Me.Controls.Add(Me.radMedium)
-        Me.Controls.Add(Me.RadioButton1)
+        Me.Controls.Add(Me.radSmall)
         Me.Name = "frmChooseFont"
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
@@ -101,10 +101,10 @@ Partial Class frmChooseFont
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents radSmall As System.Windows.Forms.RadioButton
     Friend WithEvents radMedium As System.Windows.Forms.RadioButton
     Friend WithEvents radLarge As System.Windows.Forms.RadioButton
-    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents radExtraLarge As System.Windows.Forms.RadioButton
     Friend WithEvents cmdOK As System.Windows.Forms.Button
 End Class
 End Namespace

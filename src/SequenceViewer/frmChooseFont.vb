@@ -10,7 +10,7 @@ Public Class frmChooseFont
 
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
+    Private Sub radSmall_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radSmall.CheckedChanged
         FontSize = 8.25
     End Sub
 
@@ -22,7 +22,7 @@ Public Class frmChooseFont
         FontSize = 24.0
     End Sub
 
-    Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2.CheckedChanged
+    Private Sub radExtraLarge_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radExtraLarge.CheckedChanged
         FontSize = 32.0
     End Sub
 
