@@ -944,7 +944,7 @@ Public Class CSequences
         ' "#".
         Do Until a.EndOfStream
             strLine = a.ReadLine()
-            strLine = CStr(strLine.Trim(ControlChars.Tab, " "c))
+            strLine = strLine.Trim(ControlChars.Tab, " "c)
             If Left(strLine, 1) = "#" Then
                 blnContainsSequences = True
                 Exit Do
@@ -1047,11 +1047,11 @@ Public Class CSequences
                     ' ReadLine takes the rest of the ID line, so its characters are never scanned
                     ' for "#".
                     strSite = a.ReadLine()
-                    strSite = CStr(strSite.Trim(ControlChars.Tab, " "c))
+                    strSite = strSite.Trim(ControlChars.Tab, " "c)
                     ' Text from "<" onward is dropped from the ID. "seq1 <x>" gives "seq1".
                     If strSite.Contains("<") Then
                         strSite = Left(strSite, strSite.IndexOf("<"))
-                        strSite = CStr(strSite.Trim(ControlChars.Tab, " "c))
+                        strSite = strSite.Trim(ControlChars.Tab, " "c)
                     End If
                     ' Only 1000 ID slots exist. A further ID goes out of range, and the Catch
                     ' below refuses the file.
@@ -1272,19 +1272,19 @@ continueNextC2:
                             Label(i) = " "
                         Next
                     End If
-                    strLine = CStr(strLine.Trim(ControlChars.NullChar, ControlChars.Back, ControlChars.Tab, ControlChars.Lf, ControlChars.Cr, " "c))
+                    strLine = strLine.Trim(ControlChars.NullChar, ControlChars.Back, ControlChars.Tab, ControlChars.Lf, ControlChars.Cr, " "c)
                     ' Drops the first five characters as the keyword, so LABEL must begin the
                     ' line, although the test above finds it anywhere in the line.
                     strLine = Right(strLine, strLine.Length - 5)
-                    strLine = CStr(strLine.Trim(ControlChars.NullChar, ControlChars.Back, ControlChars.Tab, ControlChars.Lf, ControlChars.Cr, " "c))
+                    strLine = strLine.Trim(ControlChars.NullChar, ControlChars.Back, ControlChars.Tab, ControlChars.Lf, ControlChars.Cr, " "c)
                     Strings_GetNextString(strLine, strSite, "TAB", "SPACE", "", "", "", "")
-                    strText = CStr(strLine.Trim(ControlChars.Tab, " "c))
+                    strText = strLine.Trim(ControlChars.Tab, " "c)
                     ' A site that is not a number throws here. The Catch keeps the labels already
                     ' read.
                     intSite = CInt(strSite)
                     ' Quotes around the text let a label begin or end with spaces, because the
                     ' trim above stops at the quote.
-                    strText = CStr(strText.Trim(Chr(34)))
+                    strText = strText.Trim(ControlChars.Quote)
                     For j = 1 To strText.Length
                         ' Sites are 1-based. Site 5 with text "ab" sets Label(4) to "a" and
                         ' Label(5) to "b".

@@ -149,7 +149,7 @@ Class Class_Sequence_List
 
         Me.currentListIndex = 0
         ' The first record of this text, or its empty list of lines before any header.
-        Me.currentList = CType(Me.AllLists(Me.AllLists.Length - Math.Max(Me.currentTitleList.Count, 1)), ArrayList)
+        Me.currentList = Me.AllLists(Me.AllLists.Length - Math.Max(Me.currentTitleList.Count, 1))
 
     End Sub
 

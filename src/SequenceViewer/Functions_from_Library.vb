@@ -140,7 +140,7 @@ Module Functions_from_Library
                 Junk1 = "\"
 
             Case "QUOTE"
-                Junk1 = Chr(34)
+                Junk1 = ControlChars.Quote
 
             Case "COMMA"
                 Junk1 = ","
@@ -171,7 +171,7 @@ Module Functions_from_Library
                 Junk2 = "\"
 
             Case "QUOTE"
-                Junk2 = Chr(34)
+                Junk2 = ControlChars.Quote
 
             Case "COMMA"
                 Junk2 = ","
@@ -201,7 +201,7 @@ Module Functions_from_Library
                 Junk3 = "\"
 
             Case "QUOTE"
-                Junk3 = Chr(34)
+                Junk3 = ControlChars.Quote
 
             Case "COMMA"
                 Junk3 = ","
@@ -231,7 +231,7 @@ Module Functions_from_Library
                 Junk4 = "\"
 
             Case "QUOTE"
-                Junk4 = Chr(34)
+                Junk4 = ControlChars.Quote
 
             Case "COMMA"
                 Junk4 = ","
@@ -261,7 +261,7 @@ Module Functions_from_Library
                 Junk5 = "\"
 
             Case "QUOTE"
-                Junk5 = Chr(34)
+                Junk5 = ControlChars.Quote
 
             Case "COMMA"
                 Junk5 = ","
@@ -291,7 +291,7 @@ Module Functions_from_Library
                 Junk6 = "\"
 
             Case "QUOTE"
-                Junk6 = Chr(34)
+                Junk6 = ControlChars.Quote
 
             Case "COMMA"
                 Junk6 = ","
