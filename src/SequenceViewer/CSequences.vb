@@ -924,9 +924,7 @@ Public Class CSequences
         Dim c As Integer
         Dim s As String, ss As String
         Dim nseqReading As Integer
-        Dim blnNSequencesOK As Boolean
         Dim i As Integer
-        Dim bf As String
         Dim strLine As String
         Dim strSite As String, strText As String, intSite As Integer
         Dim j As Integer
@@ -1086,7 +1084,7 @@ Public Class CSequences
             c = a.Read
             If c = 35 Then
                 ' Discards the ID line so its letters are not counted as bases.
-                bf = a.ReadLine
+                a.ReadLine()
                 nseqReading += 1
             Else
                 ' Text before the first "#" (notes, code, labels) is never examined here.
@@ -1163,7 +1161,7 @@ continueNextC:
         Do
             c = a.Read
             If c = 35 Then
-                strText = a.ReadLine()
+                a.ReadLine()
                 nseqReading += 1
                 ' The column counter restarts for each sequence.
                 i = 0
@@ -1647,7 +1645,6 @@ continueNextiseq:
         Dim iseg As Integer
         Dim i1 As Integer
         Dim i2 As Integer
-        Dim bp As String
         Dim iMinColumn As Integer
         Dim iMaxColumn As Integer
 
@@ -1703,9 +1700,7 @@ continueNextiseq:
         Dim i As Integer
         Dim j As Integer
         Dim blnIndelAtSite(Nbp - 1) As Boolean
-        Dim blnIndel As Boolean
         For i = 0 To Nbp - 1
-            blnIndel = False
             For j = 0 To NSequences - 1
                 If Sequences(j, i) = "-"c Then
                     blnIndelAtSite(i) = True

@@ -129,8 +129,8 @@ Public Class frmSequenceViewer
 
     Private Sub NumberOfDifferencesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumberOfDifferencesToolStripMenuItem.Click
         Dim PairwiseDifferences(,) As Integer
-        Dim bpHeader, bpColumn As Integer
-        Dim bpRow, bpColumnSpaces As String
+        Dim bpHeader As Integer
+        Dim bpRow As String
         Dim numberPerRow, numberColumns As Integer
         Dim MaxLengthIDs As Integer
         Dim nCol As Integer
@@ -245,7 +245,6 @@ Public Class frmSequenceViewer
     End Sub
 
     Private Sub FontSizeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FontSizeToolStripMenuItem.Click
-        Dim frmFont As New frmChooseFont
         My.Forms.frmChooseFont.ShowDialog()
         rtbInput.Font = New Font(rtbInput.Font.Name, CSng(My.Forms.frmChooseFont.FontSize))
         rtbOutput.Font = New Font(rtbOutput.Font.Name, CSng(My.Forms.frmChooseFont.FontSize))
