@@ -61,15 +61,15 @@ Module Functions_from_Library
     Public Function Files_GetFileNameToOpen(ByVal strFilter As String, Optional ByVal strTitle As String = "") As String
 
         ' Returns "" when the dialog is cancelled, since the ShowDialog result is not checked.
-        Dim outfile As New OpenFileDialog
+        Dim oMyOpenFileDialog As New OpenFileDialog
 
-        With outfile
+        With oMyOpenFileDialog
             .Filter = strFilter
             .Title = strTitle
             .ShowDialog()
         End With
 
-        Return outfile.FileName
+        Return oMyOpenFileDialog.FileName
 
     End Function
 

@@ -129,11 +129,11 @@ Public Class frmSequenceViewer
 
     Private Sub NumberOfDifferencesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumberOfDifferencesToolStripMenuItem.Click
         Dim PairwiseDifferences(,) As Integer
-        Dim bpHeader As Integer
-        Dim bpRow As String
-        Dim numberPerRow, numberColumns As Integer
+        Dim iHeader As Integer
+        Dim strRowNumber As String
+        Dim iRow, iColumn As Integer
         Dim MaxLengthIDs As Integer
-        Dim nCol As Integer
+        Dim iLastDisplayed As Integer
 
         Dim strOutput As New StringBuilder
 
@@ -145,11 +145,11 @@ Public Class frmSequenceViewer
         PairwiseDifferences = mSequences.NDifferences
 
         'Determine last sequence to be displaied
-        nCol = 0
+        iLastDisplayed = 0
         With mSequences
             MaxLengthIDs = .MaxLSequenceIDs
-            For numberColumns = 0 To mSequences.NSequences - 1
-                If DisplaySequence(numberColumns) Then nCol = numberColumns
+            For iColumn = 0 To mSequences.NSequences - 1
+                If DisplaySequence(iColumn) Then iLastDisplayed = iColumn
             Next
         End With
 
@@ -170,36 +170,36 @@ Public Class frmSequenceViewer
 
         'Header at start of line
         strOutput.Append(Space(MaxLengthIDs + 4) & vbTab)
-        For bpHeader = 0 To mSequences.NSequences - 1
-            If DisplaySequence(bpHeader) Then
+        For iHeader = 0 To mSequences.NSequences - 1
+            If DisplaySequence(iHeader) Then
                 ' Numbers are 1-based to match the row labels.
-                strOutput.Append(CStr((bpHeader + 1)) & ".")
-                If bpHeader < nCol Then strOutput.Append(vbTab)
+                strOutput.Append(CStr(iHeader + 1) & ".")
+                If iHeader < iLastDisplayed Then strOutput.Append(vbTab)
             End If
         Next
         strOutput.AppendLine()
         strOutput.AppendLine()
 
-        For numberPerRow = 0 To mSequences.NSequences - 1
-            If DisplaySequence(numberPerRow) Then
+        For iRow = 0 To mSequences.NSequences - 1
+            If DisplaySequence(iRow) Then
                 ' For example, "12." pads to "12. ". Labels of 4 characters or more are not
                 ' padded, so the IDs shift right from sequence 1000 on.
-                bpRow = (CStr(numberPerRow + 1) & ".").PadRight(4)
-                strOutput.Append(bpRow & mSequences.SequenceIDs(numberPerRow).PadRight(MaxLengthIDs) & vbTab)
-                For numberColumns = 0 To mSequences.NSequences - 1
-                    If DisplaySequence(numberColumns) Then
+                strRowNumber = (CStr(iRow + 1) & ".").PadRight(4)
+                strOutput.Append(strRowNumber & mSequences.SequenceIDs(iRow).PadRight(MaxLengthIDs) & vbTab)
+                For iColumn = 0 To mSequences.NSequences - 1
+                    If DisplaySequence(iColumn) Then
                         ' A sequence compared with itself prints "-" instead of a count.
-                        If numberPerRow = numberColumns Then
+                        If iRow = iColumn Then
                             strOutput.Append("-")
                         Else
-                            strOutput.Append(PairwiseDifferences(numberPerRow, numberColumns))
+                            strOutput.Append(PairwiseDifferences(iRow, iColumn))
                         End If
-                        If numberColumns < nCol Then strOutput.Append(vbTab)
+                        If iColumn < iLastDisplayed Then strOutput.Append(vbTab)
                     End If
-                Next numberColumns
-                If numberPerRow < nCol Then strOutput.AppendLine()
+                Next iColumn
+                If iRow < iLastDisplayed Then strOutput.AppendLine()
             End If
-        Next numberPerRow
+        Next iRow
 
         With strOutput
             .AppendLine()
