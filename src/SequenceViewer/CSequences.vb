@@ -920,7 +920,7 @@ Public Class CSequences
 
     Function OpenSequenceFile(ByVal strFileName As String) As Boolean
 
-        Dim a As StreamReader
+        Dim srFile As StreamReader
         Dim c As Integer
         Dim s As String, ss As String
         Dim nseqReading As Integer
@@ -934,14 +934,14 @@ Public Class CSequences
 
         strPath = strFileName
 
-        a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+        srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
 
         Dim blnContainsSequences As Boolean
 
         ' This first pass only checks that some line, after leading tabs and spaces, starts with
         ' "#".
-        Do Until a.EndOfStream
-            strLine = a.ReadLine()
+        Do Until srFile.EndOfStream
+            strLine = srFile.ReadLine()
             strLine = strLine.Trim(ControlChars.Tab, " "c)
             If Left(strLine, 1) = "#" Then
                 blnContainsSequences = True
@@ -949,7 +949,7 @@ Public Class CSequences
             End If
         Loop
 
-        a.Close()
+        srFile.Close()
 
         If Not blnContainsSequences Then
             MessageBox.Show("There does not seem to be any DNA sequences in this file. This may be because this file is not a DNA sequence file or because each sequence ID was not preceded with a '#' symbol.", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -959,11 +959,11 @@ Public Class CSequences
         'read notes
 
         Try
-            a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+            srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
             ' There is no end-of-file test here. The loop stops only at a line whose first
             ' character, after leading tabs and spaces, is "#", as the first pass found one.
             Do
-                s = a.ReadLine()
+                s = srFile.ReadLine()
                 If UCase(Left(s, 4)) = "NOTE" Then
                     ' Drops the keyword, so "NOTE  text" adds "text" as one line of Notes.
                     ss = Right(s, s.Length - 4)
@@ -972,7 +972,7 @@ Public Class CSequences
                 End If
                 If Left(s.TrimStart(ControlChars.Tab, " "c), 1) = "#" Then Exit Do
             Loop
-            a.Close()
+            srFile.Close()
         Catch
             ' Reading goes on with whatever notes were collected.
             MessageBox.Show(
@@ -983,9 +983,9 @@ Public Class CSequences
         'find genetic code to use
 
         Try
-            a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+            srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
             Do
-                s = a.ReadLine()
+                s = srFile.ReadLine()
 
                 ' The first GENETIC_CODE line naming a known code sets it. A line naming none
                 ' shows the choices and the search goes on.
@@ -1023,7 +1023,7 @@ Public Class CSequences
                     Exit Do
                 End If
             Loop
-            a.Close()
+            srFile.Close()
         Catch
             MessageBox.Show(
                 "There was some difficulty determining whether a GENETIC CODE as specified for this file, and if " &
@@ -1034,17 +1034,17 @@ Public Class CSequences
         Try
             'count number of sequences
 
-            a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+            srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
 
             Do
                 ' Characters are read one at a time, and 35 is "#". Any "#" starts an ID, not only
                 ' one at the start of a line.
-                c = a.Read
+                c = srFile.Read
                 If c = 35 Then
                     NSequences += 1
                     ' ReadLine takes the rest of the ID line, so its characters are never scanned
                     ' for "#".
-                    strSite = a.ReadLine()
+                    strSite = srFile.ReadLine()
                     strSite = strSite.Trim(ControlChars.Tab, " "c)
                     ' Text from "<" onward is dropped from the ID. "seq1 <x>" gives "seq1".
                     If strSite.Contains("<") Then
@@ -1055,9 +1055,9 @@ Public Class CSequences
                     ' below refuses the file.
                     SequenceIDs(NSequences - 1) = strSite
                 End If
-            Loop Until a.EndOfStream
+            Loop Until srFile.EndOfStream
 
-            a.Close()
+            srFile.Close()
 
             ' Shrinks the array to the real count. MaxLSequenceIDs relies on this, since it
             ' assumes every entry holds a string.
@@ -1065,7 +1065,7 @@ Public Class CSequences
 
 
         Catch
-            a.Close()
+            srFile.Close()
             MessageBox.Show(
                 "There was some difficulty counting the number of sequences in the file. Each sequence ID should be preceded with a # symbol.",
                 "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1075,16 +1075,16 @@ Public Class CSequences
 
         'find length of sequences
 
-        a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+        srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
         nseqReading = 0
         i = 0
         ' This pass measures only the first sequence. Nbp becomes its count of bases and "-", and
         ' every later sequence must match it.
         Do
-            c = a.Read
+            c = srFile.Read
             If c = 35 Then
                 ' Discards the ID line so its letters are not counted as bases.
-                a.ReadLine()
+                srFile.ReadLine()
                 nseqReading += 1
             Else
                 ' Text before the first "#" (notes, code, labels) is never examined here.
@@ -1117,7 +1117,7 @@ Public Class CSequences
                         ElseIf c = 45 Then
                             '-
                             Nbp = Nbp + 1
-                        ElseIf a.Peek = 35 Or a.Peek = -1 Then
+                        ElseIf srFile.Peek = 35 Or srFile.Peek = -1 Then
                             Exit Do
                         Else
                             ' Tab, line feed, carriage return and space are layout and are
@@ -1129,19 +1129,19 @@ Public Class CSequences
 
                             ' Any other character, such as "N" or ".", rejects the whole file.
                             MessageBox.Show("There was a problem reading the first DNA sequence." & ControlChars.NewLine & ControlChars.NewLine & "An  unexpected character was found: '" & Chr(c) & "'" & ControlChars.NewLine & ControlChars.NewLine & ControlChars.NewLine & "The file can not be opened until this problem is fixed.", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            a.Close()
+                            srFile.Close()
                             Return False
                         End If
                     Catch
                         MessageBox.Show("The was a problem reading the first sequence: '" & SequenceIDs(nseqReading - 1) & "'" & "", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        a.Close()
+                        srFile.Close()
                         Return False
                     End Try
                 End If
             End If
 continueNextC:
         Loop
-        a.Close()
+        srFile.Close()
 
         ' The first sequence had no bases.
         If Nbp = 0 Then
@@ -1155,13 +1155,13 @@ continueNextC:
 
         'read sequences
 
-        a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+        srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
         nseqReading = 0
 
         Do
-            c = a.Read
+            c = srFile.Read
             If c = 35 Then
-                a.ReadLine()
+                srFile.ReadLine()
                 nseqReading += 1
                 ' The column counter restarts for each sequence.
                 i = 0
@@ -1206,7 +1206,7 @@ continueNextC:
                             '-
                             i = i + 1
                             Sequences(nseqReading - 1, i - 1) = "-"c
-                        ElseIf (a.Peek = 35 Or a.Peek = -1) AndAlso i < Nbp Then
+                        ElseIf (srFile.Peek = 35 Or srFile.Peek = -1) AndAlso i < Nbp Then
                             MessageBox.Show(
                                 "The first DNA sequence in this file, '" & SequenceIDs(0) & "', appears to have " & Nbp &
                                 " base pairs. Sequence number #" & nseqReading & ", '" & SequenceIDs(nseqReading - 1) &
@@ -1214,7 +1214,7 @@ continueNextC:
                                 "All sequences must have the same number of base pairs." & ControlChars.NewLine & ControlChars.NewLine &
                                 "The file can not be opened until this is fixed.",
                                 "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            a.Close()
+                            srFile.Close()
                             Return False
                         Else
                             If c = 9 Then GoTo continueNextC2
@@ -1223,7 +1223,7 @@ continueNextC:
                             If c = 32 Then GoTo continueNextC2
 
                             MessageBox.Show("There was a problem reading DNA sequence #" & nseqReading & ", '" & SequenceIDs(nseqReading - 1) & "'." & ControlChars.NewLine & ControlChars.NewLine & "An  unexpected character was found: '" & Chr(c) & "'" & ControlChars.NewLine & ControlChars.NewLine & ControlChars.NewLine & "The file can not be opened until this problem is fixed.", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            a.Close()
+                            srFile.Close()
                             Return False
                         End If
                     Catch
@@ -1237,11 +1237,11 @@ continueNextC:
                                 ControlChars.NewLine & ControlChars.NewLine & "The file can not be opened until this problem is fixed.",
                                 "Sequence Viewer for Students",
                                 MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            a.Close()
+                            srFile.Close()
                             Return False
                         Else
                             MessageBox.Show("The was a problem reading the sequence: '" & SequenceIDs(nseqReading - 1) & "'" & "", "Sequence Viewer for Students", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            a.Close()
+                            srFile.Close()
                             Return False
                         End If
                     End Try
@@ -1251,14 +1251,14 @@ continueNextC:
 continueNextC2:
             ' A last sequence that ends short without a line break goes round once more, to the
             ' length check above.
-        Loop Until a.Peek() = -1 AndAlso i >= Nbp
-        a.Close()
+        Loop Until srFile.Peek() = -1 AndAlso i >= Nbp
+        srFile.Close()
 
         Try
-            a = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
+            srFile = My.Computer.FileSystem.OpenTextFileReader(strFileName, Encoding.Default)
 
             Do
-                strLine = a.ReadLine()
+                strLine = srFile.ReadLine()
                 If UCase(strLine).Contains("LABEL") Then
                     If Not LabelPresent Then
                         ' Indexes 0 to Nbp + 100, so label text may run up to 100 characters past
@@ -1292,7 +1292,7 @@ continueNextC2:
                 ' Only lines before the first ID line are searched for labels.
                 If Left(strLine.TrimStart(ControlChars.Tab, " "c), 1) = "#" Then Exit Do
             Loop
-            a.Close()
+            srFile.Close()
         Catch
             MessageBox.Show(
                 "There was a problem reading the labels for these DNA sequences.",
@@ -1305,7 +1305,7 @@ continueNextC2:
 
 
 
-        a.Dispose()
+        srFile.Dispose()
         Return True
     End Function 'OpenSequenceFile
 
@@ -1323,7 +1323,7 @@ continueNextC2:
         Dim i2 As Integer
         Dim bp As String
 
-        Dim blnSeqsPresent As Boolean
+        Dim blnNumberPrinted As Boolean
 
         sbSequences = New StringBuilder
 
@@ -1338,9 +1338,9 @@ continueNextC2:
         ' The first displayed sequence, not sequence 0, is the reference for dots and is always
         ' printed in full. DisplaySequence needs at least NSequences entries.
         iFirstSeq = -1
-        For iseg = 0 To NSequences - 1
-            If DisplaySequence(iseg) Then
-                iFirstSeq = iseg
+        For iseq = 0 To NSequences - 1
+            If DisplaySequence(iseq) Then
+                iFirstSeq = iseq
                 Exit For
             End If
         Next
@@ -1378,7 +1378,7 @@ continueNextC2:
             'add base-pair numbers
             sbSequences.Append(Space(MaxLSequenceIDs) & ControlChars.Tab)
 
-            blnSeqsPresent = False
+            blnNumberPrinted = False
             For i = i1 To i2
 
                 ' The number row puts each multiple of 10 over its own base. Position 1 prints
@@ -1396,11 +1396,11 @@ continueNextC2:
                         bp = bp.PadRight(10)
                     End If
                     sbSequences.Append(bp)
-                    blnSeqsPresent = True
+                    blnNumberPrinted = True
                 Else
                     ' Filler spaces are needed only before the first number. After that, padding
                     ' covers the columns.
-                    If Not blnSeqsPresent Then
+                    If Not blnNumberPrinted Then
                         sbSequences.Append(" ")
                     End If
                 End If
@@ -1429,35 +1429,35 @@ continueNextC2:
                 End If
             End If
 
-            For i2seq = 0 To NSequences - 1
-                If Not DisplaySequence(i2seq) Then GoTo continueNexti2seq
+            For iseq = 0 To NSequences - 1
+                If Not DisplaySequence(iseq) Then GoTo continueNextiseq
 
                 'add sequence id
 
-                sbSequences.Append(SequenceIDs(i2seq).PadRight(MaxLSequenceIDs) & ControlChars.Tab)
+                sbSequences.Append(SequenceIDs(iseq).PadRight(MaxLSequenceIDs) & ControlChars.Tab)
 
                 For i = i1 To i2
                     'add base pair
-                    If i2seq = iFirstSeq Then
-                        sbSequences.Append(Sequences(i2seq, i))
+                    If iseq = iFirstSeq Then
+                        sbSequences.Append(Sequences(iseq, i))
                     Else
                         If ShowAllBasePairs Then
-                            sbSequences.Append(Sequences(i2seq, i))
+                            sbSequences.Append(Sequences(iseq, i))
                         Else
                             ' A base equal to the reference's base prints as a dot. Gaps that
                             ' match also print as dots.
-                            If Sequences(i2seq, i) = Sequences(iFirstSeq, i) Then
+                            If Sequences(iseq, i) = Sequences(iFirstSeq, i) Then
                                 sbSequences.Append(".")
                             Else
-                                sbSequences.Append(Sequences(i2seq, i))
+                                sbSequences.Append(Sequences(iseq, i))
                             End If
                         End If
                     End If
                 Next i
 
                 sbSequences.AppendLine()
-continueNexti2seq:
-            Next i2seq
+continueNextiseq:
+            Next iseq
 
             sbSequences.AppendLine()
             sbSequences.AppendLine()
@@ -1483,7 +1483,7 @@ continueNexti2seq:
         Dim iaa1 As Integer, iaa2 As Integer, iaa3 As Integer
         Dim blnAAsMatch As Boolean
 
-        Dim blnSeqsPresent As Boolean
+        Dim blnNumberPrinted As Boolean
 
         sbSequences = New StringBuilder
 
@@ -1536,7 +1536,7 @@ continueNexti2seq:
             'add base-pair numbers
             sbSequences.Append(Space(MaxLSequenceIDs) & ControlChars.Tab)
 
-            blnSeqsPresent = False
+            blnNumberPrinted = False
             For i = i1 To i2
 
                 If i + 1 = 1 Then
@@ -1549,9 +1549,9 @@ continueNexti2seq:
                         bp = bp.PadRight(10)
                     End If
                     sbSequences.Append(bp)
-                    blnSeqsPresent = True
+                    blnNumberPrinted = True
                 Else
-                    If Not blnSeqsPresent Then
+                    If Not blnNumberPrinted Then
                         sbSequences.Append(" ")
                     End If
                 End If
