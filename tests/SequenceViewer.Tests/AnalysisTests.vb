@@ -1,5 +1,5 @@
 ''' <summary>
-''' V4: the table of base pair differences on the Output tab. The tests begin behind the Analysis
+''' The table of base pair differences on the Output tab. The tests begin behind the Analysis
 ''' password, at the menu item that the password reveals.
 ''' </summary>
 Public Class AnalysisTests

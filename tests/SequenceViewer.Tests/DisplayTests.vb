@@ -1,4 +1,4 @@
-''' <summary>V3 and V6-V9: copying, and the Display menu's ways of showing the sequences.</summary>
+''' <summary>Copying, and the Display menu's ways of showing the sequences.</summary>
 Public Class DisplayTests
 
     <Fact>

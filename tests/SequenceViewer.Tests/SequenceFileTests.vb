@@ -1,4 +1,4 @@
-''' <summary>V2: File > Open and the rules of CSequences.OpenSequenceFile.</summary>
+''' <summary>File > Open and the rules of CSequences.OpenSequenceFile.</summary>
 Public Class SequenceFileTests
 
     <Fact>

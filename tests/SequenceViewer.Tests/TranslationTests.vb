@@ -1,4 +1,4 @@
-''' <summary>V5: Display > Show amino acid sequence and CSequences.TranslateSequences.</summary>
+''' <summary>Display > Show amino acid sequence and CSequences.TranslateSequences.</summary>
 Public Class TranslationTests
 
     <Fact>
