@@ -26,31 +26,31 @@ Class Class_Sequence
     ''' </summary>
     Sub CollapseToNACGT()
 
-        Dim A As ArrayList
+        Dim AllowedLetters As ArrayList
         Dim ReturnString As String
-        Dim NextCharNumber As Integer
+        Dim SequenceLength As Integer
         Dim NextChar As String
 
-        A = New ArrayList
-        A.Clear()
-        A.Add("a")
-        A.Add("A")
-        A.Add("c")
-        A.Add("C")
-        A.Add("g")
-        A.Add("G")
-        A.Add("t")
-        A.Add("T")
-        A.Add("u")
-        A.Add("U")
+        AllowedLetters = New ArrayList
+        AllowedLetters.Clear()
+        AllowedLetters.Add("a")
+        AllowedLetters.Add("A")
+        AllowedLetters.Add("c")
+        AllowedLetters.Add("C")
+        AllowedLetters.Add("g")
+        AllowedLetters.Add("G")
+        AllowedLetters.Add("t")
+        AllowedLetters.Add("T")
+        AllowedLetters.Add("u")
+        AllowedLetters.Add("U")
 
         ReturnString = ""
-        NextCharNumber = Sequence.Length
+        SequenceLength = Sequence.Length
 
-        For i = 1 To NextCharNumber
+        For i = 1 To SequenceLength
 
             NextChar = Sequence.Substring(i - 1, 1)
-            If A.Contains(NextChar) = True Then
+            If AllowedLetters.Contains(NextChar) = True Then
                 ReturnString = ReturnString & NextChar
             Else
                 ReturnString = ReturnString & "N"
